@@ -324,7 +324,7 @@ Class Session
                     result.Count = reader.RecordsAffected
                     Return If(Regex.IsMatch(sql, "^\s*(INSERT|UPDATE|DELETE)\b", Opts), result, Nothing)
                 End If
-                result.Read(reader, browse)
+                result.Read(reader, If(Me.browse, db, Nothing))
                 Return result
             End Using
         End Using

@@ -18,7 +18,8 @@ Class Result
     Public Rows As New List(Of Object())
     Public Count As Integer
 
-    Public Sub Read(ByVal reader As SqliteDataReader, ByVal browse As Boolean)
+    ''' <summary>Reads the rows; with browse, the connection, also each column's base table, base name and key.</summary>
+    Public Sub Read(ByVal reader As SqliteDataReader, ByVal browse As SqliteConnection)
         Dim n As Integer = reader.FieldCount
         ReDim Columns(n - 1), Kinds(n - 1), Scales(n - 1), BaseSchema(n - 1), BaseTable(n - 1), BaseColumn(n - 1), IsKey(n - 1)
         Dim declared(n - 1) As String
@@ -26,13 +27,21 @@ Class Result
             Columns(i) = reader.GetName(i)
             declared(i) = reader.GetDataTypeName(i).ToLowerInvariant()
         Next
-        If browse Then
+        If browse IsNot Nothing Then
             For Each column As DataRow In reader.GetSchemaTable().Rows
                 Dim i As Integer = CInt(column("ColumnOrdinal"))
-                BaseSchema(i) = column("BaseSchemaName") & ""
+                BaseSchema(i) = column("BaseCatalogName") & ""
                 BaseTable(i) = column("BaseTableName") & ""
                 BaseColumn(i) = column("BaseColumnName") & ""
-                IsKey(i) = column("IsKey") IsNot DBNull.Value AndAlso CBool(column("IsKey"))
+                If BaseTable(i) <> "" Then
+                    Using cmd As SqliteCommand = browse.CreateCommand()
+                        cmd.CommandText = "SELECT pk FROM pragma_table_info($t, $s) WHERE name = $c COLLATE NOCASE"
+                        cmd.Parameters.AddWithValue("$t", BaseTable(i))
+                        cmd.Parameters.AddWithValue("$s", BaseSchema(i))
+                        cmd.Parameters.AddWithValue("$c", BaseColumn(i))
+                        IsKey(i) = CLng(cmd.ExecuteScalar()) > 0
+                    End Using
+                End If
             Next
         End If
         While reader.Read()

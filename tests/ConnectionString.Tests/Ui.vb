@@ -23,6 +23,7 @@ Module Ui
         Dim shown As New List(Of String)
         Dim pending As New Queue(Of String)(If(answers, New String() {}))
         Dim known As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
+        Dim failure As Exception = Nothing
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
@@ -30,15 +31,21 @@ Module Ui
                     If known.Contains(f) OrElse Not f.Visible Then Continue For
                     known.Add(f)
                     timer.Stop()
-                    If f.GetType().FullName = "System.Windows.Forms.MessageBox+MessageBoxForm" Then
-                        shown.Add(f.Text & "|" & String.Join(" ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
-                        Dim answer As String = If(pending.Count > 0, pending.Dequeue(), "")
-                        Dim button As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = answer)
-                        If button IsNot Nothing Then button.PerformClick() Else f.Close()
-                    ElseIf onForm IsNot Nothing Then
-                        onForm(f)
-                    End If
-                    timer.Start()
+                    Try
+                        If f.GetType().FullName = "System.Windows.Forms.MessageBox+MessageBoxForm" Then
+                            shown.Add(f.Text & "|" & String.Join(" ", f.GetType().GetFields(BindingFlags.Instance Or BindingFlags.NonPublic).Where(Function(x) x.FieldType Is GetType(String)).Select(Function(x) x.GetValue(f))))
+                            Dim answer As String = If(pending.Count > 0, pending.Dequeue(), "")
+                            Dim button As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = answer)
+                            If button IsNot Nothing Then button.PerformClick() Else f.Close()
+                        ElseIf onForm IsNot Nothing Then
+                            onForm(f)
+                        End If
+                    Catch ex As Exception
+                        failure = ex
+                        f.Close()
+                    Finally
+                        timer.Start()
+                    End Try
                 Next
             End Sub
         timer.Start()
@@ -47,6 +54,7 @@ Module Ui
         Finally
             timer.Dispose()
         End Try
+        If failure IsNot Nothing Then Throw New Exception("Failed in " & failure.TargetSite.Name, failure)
         Return shown
     End Function
 
