@@ -222,7 +222,7 @@ Class Session
             End If
             Return True
         Catch ex As Exception
-            t.ErrorToken(If(TypeOf ex Is SqliteException, 208, 50000), 16, ex.Message)
+            t.ErrorToken(50000, 16, ex.Message)
             t.Done(done, 2, &HC1, 0)
             Return False
         End Try
