@@ -84,11 +84,6 @@ Namespace Janus.Windows.GridEX
 
         Public Event FormattingRow As EventHandler(Of RowLoadEventArgs)
 
-        Protected Overrides Sub OnRowPrePaint(ByVal e As DataGridViewRowPrePaintEventArgs)
-            MyBase.OnRowPrePaint(e)
-            RaiseEvent FormattingRow(Me, New RowLoadEventArgs)
-        End Sub
-
         ''' <summary>Commits the edit of the current cell into the bound DataTable.</summary>
         Public Sub UpdateData()
             CommitEdit(DataGridViewDataErrorContexts.Commit)

@@ -91,16 +91,16 @@ Module TSql
 
     ''' <summary>A + beside a string literal joins strings: SQLite's ||.</summary>
     Private Function JoinStrings(ByVal sql As String) As String
-        Dim sb As New StringBuilder(sql)
+        Dim sb As New StringBuilder
         Dim inString As Boolean = False
         For i As Integer = 0 To sql.Length - 1
             If sql(i) = "'"c Then inString = Not inString
-            If sql(i) = "+"c AndAlso Not inString Then
-                Dim before As String = sql.Substring(0, i).TrimEnd()
-                Dim after As String = sql.Substring(i + 1).TrimStart()
-                If before.EndsWith("'") OrElse after.StartsWith("'") Then sb(i) = "|"c : sb.Insert(i, " |") : Return JoinStrings(sb.ToString())
+            If sql(i) = "+"c AndAlso Not inString AndAlso (sql.Substring(0, i).TrimEnd().EndsWith("'") OrElse sql.Substring(i + 1).TrimStart().StartsWith("'")) Then
+                sb.Append("||")
+            Else
+                sb.Append(sql(i))
             End If
         Next
-        Return sql
+        Return sb.ToString()
     End Function
 End Module
