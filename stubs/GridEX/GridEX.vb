@@ -84,6 +84,19 @@ Namespace Janus.Windows.GridEX
 
         Public Event FormattingRow As EventHandler(Of RowLoadEventArgs)
 
+        Private source As Object
+
+        ''' <summary>Shows the table's current rows each time it is set, through a new view of it.</summary>
+        Public Shadows Property DataSource As Object
+            Get
+                Return source
+            End Get
+            Set(ByVal value As Object)
+                source = value
+                MyBase.DataSource = If(TypeOf value Is System.Data.DataTable, New System.Data.DataView(CType(value, System.Data.DataTable)), value)
+            End Set
+        End Property
+
         ''' <summary>Commits the edit of the current cell into the bound DataTable.</summary>
         Public Sub UpdateData()
             CommitEdit(DataGridViewDataErrorContexts.Commit)

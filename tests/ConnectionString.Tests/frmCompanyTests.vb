@@ -40,18 +40,18 @@ Public Class frmCompanyTests
         Sql("HR", "delete from com_company")
         Sql("HR", "insert into com_company values (@p0, @p1, @p2, @p3, @p4)", 7, "07", "บริษัท", "Company", False)
         Sql("HR", "insert into com_company values (@p0, @p1, @p2, @p3, @p4)", 8, "08", "Other", Nothing, False)
-        Dim reloaded As Object = Nothing
+        Dim shown As String() = Nothing
         OpenFrmCompany("HR", "TA", False,
             Sub(f)
                 Dim grid As Janus.Windows.GridEX.GridEX = f.grd_Detail
                 grid.CurrentCell = grid.Rows(0).Cells("ChkSendPersonToFingerScan")
                 grid.CurrentCell.Value = True
                 GetType(Control).GetMethod("OnKeyUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {New KeyEventArgs(Keys.Enter)})
-                reloaded = Companies(f).Select("ID_Company = 7")(0)("ChkSendPersonToFingerScan")
+                shown = grid.Rows.Cast(Of DataGridViewRow)().Where(Function(r) Not r.IsNewRow).Select(Function(r) String.Join("|", r.Cells("name").Value, r.Cells("ChkSendPersonToFingerScan").Value)).ToArray()
             End Sub)
         Assert.Equal(True, Sql("HR", "select ChkSendPersonToFingerScan from com_company where ID_Company = 7"))
         Assert.Equal(False, Sql("HR", "select ChkSendPersonToFingerScan from com_company where ID_Company = 8"))
-        Assert.Equal(True, reloaded)
+        Assert.Equal({"07 บริษัท|True", "08 Other|False"}, shown)
     End Sub
 
     ''' <summary>The send logs written since the given time, oldest first.</summary>
