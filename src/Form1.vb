@@ -53,6 +53,7 @@ Public Class Form1
             Catch ex As Exception
                 _IPaddress = ""
             End Try
+            key.Close()
             ' The globals are assigned only after every registry read succeeds. On an earlier
             ' failure they keep their previous values, and Form1_Load shows those.
             TSVName = _ServerName
@@ -109,6 +110,7 @@ Public Class Form1
             Catch ex As Exception
                 _IPaddress = ""
             End Try
+            key.Close()
 
 
             ' sqlconHR is replaced before the test open, so a failed open still leaves these
@@ -252,9 +254,8 @@ Public Class Form1
 
         '----------------------Save in register---------------------------------------------------
         Dim skey As RegistryKey
-        ' The registry is written before any schema step, so the new settings stay saved even if a
-        ' later step throws out of this handler. CreateSubKey under LocalMachine needs write
-        ' access to that hive.
+        ' The registry is written before any schema step, so the new settings stay saved even if the
+        ' connection below fails. CreateSubKey under LocalMachine needs write access to that hive.
         skey = Registry.LocalMachine.CreateSubKey("Software\Tiger\ZK")
 
         Dim S_Servername As String = Trim(zkServer.Text)
@@ -278,6 +279,7 @@ Public Class Form1
         skey.SetValue("DatabaseName", S_DatabaseName)
         skey.SetValue("UserID", S_UserID)
         skey.SetValue("Password", S_Password)
+        skey.Close()
 
         '----------------------------------------------------------------------
 
@@ -288,7 +290,12 @@ Public Class Form1
         '----------------------------------Create--------------Table------------------------------------------
         Dim objConn As connExecute
         objConn = New connExecute(0)
-        objConn.cmdConnection()
+        Try
+            objConn.cmdConnection()
+        Catch ex As Exception
+            MessageBox.Show("Connect (ZK) Fail", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End Try
         '------------
         Try
             objConn.sqlStr = "CREATE TABLE [ZFM_Cmb1](" & _
@@ -464,17 +471,19 @@ Public Class Form1
         arr_OpLog_type(30) = "Enroll one User"
         arr_OpLog_type(31) = "Modify FP Template"
         arr_OpLog_type(32) = "Duress Alarm"
-        ' These inserts and the ZFM_ReturnValues inserts below are outside any Try, so a failure
-        ' in one of them ends the handler before the later tables are created. The loop bound must
-        ' match the last filled index of arr_OpLog_type. Entries 33 to 39 are Nothing and would be
-        ' inserted as empty text.
+        ' Each insert has its own Try, so a failing one is skipped and the later tables are still
+        ' created. The loop bound must match the last filled index of arr_OpLog_type. Entries 33 to
+        ' 39 are Nothing and would be inserted as empty text.
         For i As Integer = 0 To 32
+            Try
+                ' Each text is placed between single quotes, so an entry must not contain an ASCII
+                ' apostrophe.
+                objConn.sqlStr = "insert into ZFM_opLogtype(OptypeID,OpLog_type,OpLog_typeTh) values(" & i & ",'" & arr_OpLog_type(i) & "','" & arr_OpLog_type(i) & "') "
+                objConn.cmdTxt()
+                objConn.ExecuteNonQuery()
+            Catch ex As Exception
 
-            ' Each text is placed between single quotes, so an entry must not contain an ASCII
-            ' apostrophe.
-            objConn.sqlStr = "insert into ZFM_opLogtype(OptypeID,OpLog_type,OpLog_typeTh) values(" & i & ",'" & arr_OpLog_type(i) & "','" & arr_OpLog_type(i) & "') "
-            objConn.cmdTxt()
-            objConn.ExecuteNonQuery()
+            End Try
         Next
         '------------
         Try
@@ -501,53 +510,57 @@ Public Class Form1
 
         End Try
 
-        ' CmdReturn is the primary key, so each code appears once. Codes not listed here show a
-        ' NULL NoteTxt through the LEFT JOIN in V_CommandToManchine.
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-12,'indicates invalid fingerprint template.') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+        Try
+            ' CmdReturn is the primary key, so each code appears once. Codes not listed here show a
+            ' NULL NoteTxt through the LEFT JOIN in V_CommandToManchine.
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-12,'indicates invalid fingerprint template.') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-11,'indicates invalid fingerprint template format.') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-11,'indicates invalid fingerprint template format.') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-10 ,'indicates the user specified by the PIN does not exist on the equipment. You can only perform related operations after adding this user by running the DATA UPDATE USERINFO command.') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-10 ,'indicates the user specified by the PIN does not exist on the equipment. You can only perform related operations after adding this user by running the DATA UPDATE USERINFO command.') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-9,'indicates the fingerprint template and the given size do not match (This value is not supported in earlier versions. The fingerprint template length verification is added in current version.)') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-9,'indicates the fingerprint template and the given size do not match (This value is not supported in earlier versions. The fingerprint template length verification is added in current version.)') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-3 ,'indicates access error.') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-3 ,'indicates access error.') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-1 ,'indicates parameter error.') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(-1 ,'indicates parameter error.') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values( 0,'indicates successful registration.') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values( 0,'indicates successful registration.') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        ' The apostrophe in this text is a typographic one, not the ASCII quote, so it does not
-        ' end the SQL literal.
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(2 ,'indicates the user’s fingerprint exists.') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            ' The apostrophe in this text is a typographic one, not the ASCII quote, so it does not
+            ' end the SQL literal.
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(2 ,'indicates the user’s fingerprint exists.') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values( 4,'indicates registration failure due to poor fingerprint quality or inconsistency of fingerprints pressed in three consecutive times.') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values( 4,'indicates registration failure due to poor fingerprint quality or inconsistency of fingerprints pressed in three consecutive times.') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values( 5,'indicates the registered fingerprint already exists in the fingerprint library (fingerprint repetition).') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values( 5,'indicates the registered fingerprint already exists in the fingerprint library (fingerprint repetition).') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
 
-        objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(6 ,'Indicates deregistration.') "
-        objConn.cmdTxt()
-        objConn.ExecuteNonQuery()
+            objConn.sqlStr = "insert into ZFM_ReturnValues(CmdReturn,NoteTxt) values(6 ,'Indicates deregistration.') "
+            objConn.cmdTxt()
+            objConn.ExecuteNonQuery()
+        Catch ex As Exception
+
+        End Try
 
         '---------------------------------------
         Try
@@ -572,18 +585,22 @@ Public Class Form1
 
         End Try
         '------------------------
-        myCmd = " SELECT UserName From ZFM_User "
-        objConn.sqlStr = myCmd
-        objConn.cmdTxt()
-        ResultTxt = objConn.ExecuteScalar("", Nothing)
-        ' In VB both Nothing and an empty string compare equal to "", so admin is added only when
-        ' the query yields no user name. A first row with an empty or NULL UserName counts the
-        ' same way.
-        If ResultTxt = "" Then
-            objConn.sqlStr = "INSERT INTO  [ZFM_User] ([UserName],[PWD],[IsTiger]) values('admin','admin',0)"
+        Try
+            myCmd = " SELECT UserName From ZFM_User "
+            objConn.sqlStr = myCmd
             objConn.cmdTxt()
-            objConn.ExecuteNonQuery()
-        End If
+            ResultTxt = objConn.ExecuteScalar("", Nothing)
+            ' In VB both Nothing and an empty string compare equal to "", so admin is added only when
+            ' the query yields no user name. A first row with an empty or NULL UserName counts the
+            ' same way.
+            If ResultTxt = "" Then
+                objConn.sqlStr = "INSERT INTO  [ZFM_User] ([UserName],[PWD],[IsTiger]) values('admin','admin',0)"
+                objConn.cmdTxt()
+                objConn.ExecuteNonQuery()
+            End If
+        Catch ex As Exception
+
+        End Try
         '----------------
         Try
             objConn.sqlStr = "CREATE TABLE [ZFM_Zone](" & _
@@ -1516,7 +1533,12 @@ Public Class Form1
         Dim objConn As connExecute
         objConn = New connExecute(0)
 
-        objConn.cmdConnection()
+        Try
+            objConn.cmdConnection()
+        Catch ex As Exception
+            MessageBox.Show("Connect (ZK) Fail", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
+        End Try
         Try
             ' The primary-key names keep the WFM_ and WFP_ prefixes given in the CREATE
             ' statements, even though the tables are ZFM_ and ZFP_. Renaming a constraint there
@@ -1740,6 +1762,7 @@ Public Class Form1
         skey.SetValue("UserID", S_UserID)
         skey.SetValue("Password2", S_Password)
         skey.SetValue("ServerNamePublicIP", S_PublicIP)
+        skey.Close()
         '------------------------------------------------------------------------------------------------------
         Dim sql As String = "server=" & txtPubicIP.Text & ";database=" & zkDatabase.Text & ";uid=" & txtUserNameHR.Text & ";pwd=" & txtPWDHR.Text
         Dim ds As New DataSet
@@ -1758,19 +1781,22 @@ Public Class Form1
         ' With no row, the insert also sets ckCom and the three IsUpdate flags. The update has no
         ' WHERE clause, so it changes every row and leaves those columns as they are.
         If ds.Tables("ckCom").Rows.Count = 0 Then
-            cmdsqlStr = " Insert into [{0}].[dbo].PNM_ckCom (ckCom,ckcomFingerScanner,IClockServerIP,IsUpdateCmb1,IsUpdateCmb2,IsUpdatePosition) values ('Standard','iClock(Tiger)','" & sql.Replace("'", "''") & "',0,0,0)"
+            cmdsqlStr = " Insert into [{0}].[dbo].PNM_ckCom (ckCom,ckcomFingerScanner,IClockServerIP,IsUpdateCmb1,IsUpdateCmb2,IsUpdatePosition) values ('Standard','iClock(Tiger)','{1}',0,0,0)"
         Else
-            cmdsqlStr = " Update [{0}].[dbo].PNM_ckCom set ckcomFingerScanner='iClock(Tiger)',IClockServerIP='" & sql.Replace("'", "''") & "'"
+            cmdsqlStr = " Update [{0}].[dbo].PNM_ckCom set ckcomFingerScanner='iClock(Tiger)',IClockServerIP='{1}'"
         End If
         Dim myCmd As connExecute
         myCmd = New connExecute(0)
-        ' A failed insert or update is swallowed here, and the message below appears either way.
+        ' The connection string goes in as a format argument, so braces in it stay as typed. A failed
+        ' insert or update shows its error in place of the message below.
         Try
-            myCmd.sqlStr = String.Format(cmdsqlStr, S_DatabaseName.Replace("]", "]]"))
+            myCmd.sqlStr = String.Format(cmdsqlStr, S_DatabaseName.Replace("]", "]]"), sql.Replace("'", "''"))
             myCmd.cmdConnection()
             myCmd.ExecuteNonQuery()
         Catch ex As Exception
-
+            myCmd.Close()
+            MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         myCmd.Close()
         MessageBox.Show("บันทึกการติดตั้งค่า เรียบร้อย", "ข้อความ", MessageBoxButtons.OK, MessageBoxIcon.Information)
