@@ -56,7 +56,7 @@ Public Class frmCompany
         ' before decrypting. A value without "#" is used as it is.
         If ss.GetValue("Password") & "" = "" Then
             Dim my As New MyCrypt()
-            TPassword = ss.GetValue("Password2")
+            TPassword = ss.GetValue("Password2") & ""
             If TPassword.StartsWith("#") AndAlso TPassword.Length > 0 Then
                 TPassword = TPassword.Substring(1)
                 TPassword = my.Decrypt(TPassword, "YOUR_CRYPT_KEY")
@@ -71,6 +71,7 @@ Public Class frmCompany
             End If
         End If
         databaseName = ss.GetValue("DatabaseName")
+        ss.Close()
 
     End Sub
     Sub GetCompany()
@@ -287,6 +288,7 @@ Public Class frmCompany
                 End Try
             End If
         End If
+        cn.Close()
         Dim msg As String = ""
 
 
@@ -362,6 +364,7 @@ Public Class frmCompany
             System.Diagnostics.Process.Start(FileName)
         Catch ex As Exception
             MsgBox("สร้าง LogFile ไม่ได้เพราะ " & vbCrLf & ex.Message, MsgBoxStyle.Exclamation)
+            con1.Close()
             Exit Sub
         End Try
 
