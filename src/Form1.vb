@@ -23,11 +23,11 @@ Public Class Form1
             ' throws. The Catch below therefore handles an unconfigured machine as well as a
             ' failed connection.
             Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Tiger\ZK")
-            Dim _ServerName As String = CType(key.GetValue("ServerName"), String)
+            Dim _ServerName As String = key.GetValue("ServerName")
             ' Appending "" turns a missing DatabaseName into an empty string instead of Nothing.
-            Dim _DatabaseName As String = CType(key.GetValue("DatabaseName") & "", String)
-            Dim _UserID As String = CType(key.GetValue("UserID"), String)
-            Dim _Password As String = CType(key.GetValue("Password"), String)
+            Dim _DatabaseName As String = key.GetValue("DatabaseName") & ""
+            Dim _UserID As String = key.GetValue("UserID")
+            Dim _Password As String = key.GetValue("Password")
 
             ' A missing Password value leaves _Password as Nothing, so StartsWith throws and the
             ' outer Catch reports the failure. The leading # is the marker Button1_Click writes on
@@ -49,7 +49,7 @@ Public Class Form1
 
             Dim _IPaddress As String
             Try
-                _IPaddress = CType(key.GetValue("IPAddress"), String)
+                _IPaddress = key.GetValue("IPAddress")
             Catch ex As Exception
                 _IPaddress = ""
             End Try
@@ -87,17 +87,17 @@ Public Class Form1
         Try
             Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey("Software\Tiger\HR")
 
-            Dim _ServerName As String = CType(key.GetValue("ServerName"), String)  'key info
+            Dim _ServerName As String = key.GetValue("ServerName")  'key info
 
-            Dim _DatabaseName As String = CType(key.GetValue("DatabaseName") & "", String)  'key info
+            Dim _DatabaseName As String = key.GetValue("DatabaseName") & ""  'key info
 
-            Dim _UserID As String = CType(key.GetValue("UserID"), String)  'key info
+            Dim _UserID As String = key.GetValue("UserID")  'key info
 
             ' The HR password is stored under Password2, not Password. Button5_Click writes the
             ' same name.
-            Dim _Password As String = CType(key.GetValue("Password2"), String)  'key info
+            Dim _Password As String = key.GetValue("Password2")  'key info
 
-            Dim _S_publicIP As String = CType(key.GetValue("ServerNamePublicIP"), String) 'key info
+            Dim _S_publicIP As String = key.GetValue("ServerNamePublicIP") 'key info
 
             If _Password.StartsWith("#") And _Password.Length > 0 Then
                 Dim crypt As MyCrypt = New MyCrypt()
@@ -106,7 +106,7 @@ Public Class Form1
             End If
             Dim _IPaddress As String
             Try
-                _IPaddress = CType(key.GetValue("IPAddress"), String)
+                _IPaddress = key.GetValue("IPAddress")
             Catch ex As Exception
                 _IPaddress = ""
             End Try
