@@ -93,7 +93,7 @@ Public Class frmCompany
     Private Sub grd_Detail_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles grd_Detail.KeyUp
         ' Enter commits the row. UpdateData must run first so the grid edit reaches the DataTable
         ' before Update writes it to the database. The reload then shows the stored values.
-        If e.KeyCode = 13 Or e.KeyValue = 13 Then
+        If e.KeyCode = Keys.Enter Then
             grd_Detail.UpdateData()
 
             daCompany.Update(ds, "com_company")
