@@ -312,10 +312,10 @@ Public Class frmCompany
         sb.AppendLine("**************status,PersonID,PersonCode,PersonCardID,FnameT,LnameT,FnameE,LnameE,Cmb1ID,Cmb2ID,PositionID,CompanyID******************")
         For Each d In dspromer.Tables("person").Rows
             msg = ""
-            Dim PersonCode As String = d("PersonCardID") & ""
+            Dim PersonCardID As String = d("PersonCardID") & ""
             ' A card ID made only of spaces passes the SQL filter, so it is caught here. That
             ' person is logged as an error and not sent.
-            If PersonCode.Trim = "" Then
+            If PersonCardID.Trim = "" Then
                 msg = "Error not have personcardid "
             Else
                 sqlStr = " select Personid From ZFP_Person Where PersonID =" & Val(d("PersonID") & "") & ""
@@ -328,7 +328,7 @@ Public Class frmCompany
                 If obj = "" Then
                     ' PersonID is kept as it is from HR, so later runs find the same row by
                     ' PersonID and update it.
-                    con1.sqlStr = String.Format(strInsert, d("PersonID"), SqlText(d("PersonCode")), SqlText(PersonCode), SqlText(d("FnameT")), SqlText(d("LnameT")), SqlText(d("FnameE")), SqlText(d("LnameE")), Val(d("Cmb1ID") & ""), Val(d("Cmb2ID") & ""), Val(d("PositionID") & ""), Val(d("CompanyID") & ""))
+                    con1.sqlStr = String.Format(strInsert, d("PersonID"), SqlText(d("PersonCode")), SqlText(PersonCardID), SqlText(d("FnameT")), SqlText(d("LnameT")), SqlText(d("FnameE")), SqlText(d("LnameE")), Val(d("Cmb1ID") & ""), Val(d("Cmb2ID") & ""), Val(d("PositionID") & ""), Val(d("CompanyID") & ""))
                     con1.cmdTxt()
                     Try
                         con1.ExecuteNonQuery()
@@ -339,7 +339,7 @@ Public Class frmCompany
                         msg = "Error : " & ex.Message
                     End Try
                 Else
-                    con1.sqlStr = String.Format(strUpdate, d("PersonID"), SqlText(d("PersonCode")), SqlText(PersonCode), SqlText(d("FnameT")), SqlText(d("LnameT")), SqlText(d("FnameE")), SqlText(d("LnameE")), Val(d("Cmb1ID") & ""), Val(d("Cmb2ID") & ""), Val(d("PositionID") & ""), Val(d("CompanyID") & ""))
+                    con1.sqlStr = String.Format(strUpdate, d("PersonID"), SqlText(d("PersonCode")), SqlText(PersonCardID), SqlText(d("FnameT")), SqlText(d("LnameT")), SqlText(d("FnameE")), SqlText(d("LnameE")), Val(d("Cmb1ID") & ""), Val(d("Cmb2ID") & ""), Val(d("PositionID") & ""), Val(d("CompanyID") & ""))
                     con1.cmdTxt()
                     Try
                         con1.ExecuteNonQuery()
@@ -349,7 +349,7 @@ Public Class frmCompany
                     End Try
                 End If
             End If
-            sb.AppendLine(msg & "," & d("PersonID") & "," & d("PersonCode") & "," & PersonCode & "," & d("FnameT") & "," & d("LnameT") & "," & d("FnameE") & "," & d("LnameE") & "," & d("Cmb1ID") & "," & d("Cmb2ID") & "," & d("PositionID") & "," & d("CompanyID"))
+            sb.AppendLine(msg & "," & d("PersonID") & "," & d("PersonCode") & "," & PersonCardID & "," & d("FnameT") & "," & d("LnameT") & "," & d("FnameE") & "," & d("LnameE") & "," & d("Cmb1ID") & "," & d("Cmb2ID") & "," & d("PositionID") & "," & d("CompanyID"))
         Next
         ' This message appears before the log file is written.
         MsgBox("ส่งข้อมูลเข้า DalsaLor เรียบร้อย", MsgBoxStyle.Information)
