@@ -132,7 +132,6 @@ Public Class frmCompany
         Dim cn As New System.Data.SqlClient.SqlConnection(sqlconHR)
         Dim da1 As New System.Data.SqlClient.SqlDataAdapter("SELECT * FROM PNM_ckCom", cn)
         da1.Fill(dt)
-        Dim cm As SqlCommand = cn.CreateCommand()
         Dim con1 As New connExecute(0)
         con1.cmdConnection()
         If cn.State = ConnectionState.Closed Then cn.Open()
@@ -293,7 +292,6 @@ Public Class frmCompany
 
 
         Dim dspromer As New DataSet
-        Dim tblpromer As New DataTable
         Dim sb As New StringBuilder
         Dim FileName As String
 
