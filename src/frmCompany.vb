@@ -291,7 +291,7 @@ Public Class frmCompany
         Dim msg As String = ""
 
 
-        Dim dspromer As New DataSet
+        Dim dsPerson As New DataSet
         Dim sb As New StringBuilder
         Dim FileName As String
 
@@ -299,16 +299,16 @@ Public Class frmCompany
         ' whose company has ChkSendPersonToFingerScan=1.
         Dim sqlPerson As String = "select PersonID,PersonCode,PersonCardID,FnameT,LnameT,FnameE,LnameE,Cmb1ID,Cmb2ID,PositionID,CompanyID from [{0}].[dbo].pnt_person a Where (a.Resignstatus=1 and a.chkDeletePerson=1 and a.PersonCardID<>'')and exists (select * from [{0}].[dbo].COM_Company b where ChkSendPersonToFingerScan=1 and a.CompanyID = b.ID_Company)"
         Try
-            dspromer.Tables("Person").Clear()
+            dsPerson.Tables("Person").Clear()
         Catch ex As Exception
 
         End Try
 
-        da.GetDataset(dspromer, String.Format(sqlPerson, databaseName), "Person", False)
+        da.GetDataset(dsPerson, String.Format(sqlPerson, databaseName), "Person", False)
         ' Header for the log. Each following line starts with the status ADD, UPDATE or Error,
         ' followed by the same fields in this order.
         sb.AppendLine("**************status,PersonID,PersonCode,PersonCardID,FnameT,LnameT,FnameE,LnameE,Cmb1ID,Cmb2ID,PositionID,CompanyID******************")
-        For Each d In dspromer.Tables("person").Rows
+        For Each d In dsPerson.Tables("person").Rows
             msg = ""
             Dim PersonCardID As String = d("PersonCardID") & ""
             ' A card ID made only of spaces passes the SQL filter, so it is caught here. That
