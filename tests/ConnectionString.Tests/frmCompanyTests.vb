@@ -1,7 +1,7 @@
 Imports System.IO
 Imports System.Reflection
 
-''' <summary>The jobs of frmCompany, the sending window, opened from Form1 as a user opens it.</summary>
+''' <summary>frmCompany, the sending window, opened from Form1 as a user opens it.</summary>
 Public Class frmCompanyTests
 
     ''' <summary>Tests the attendance settings, saves the HR settings with Button5 and opens frmCompany with Button8; act runs on it.</summary>
